@@ -109,6 +109,10 @@ Public Partial Class MainPage
 
     Protected Sub DownloadCompleted(ByVal s As Object, ByVal e As System.Net.DownloadStringCompletedEventArgs) Handles wc.DownloadStringCompleted
 
+        If e.Error IsNot Nothing Then
+            referer.ClearValue(DiagramItem.BrushProperty)
+            referer = Nothing
+        End If
         Parse(e.Result)
 
     End Sub

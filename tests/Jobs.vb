@@ -7,8 +7,8 @@ Public Class Jobs
         Return app.RootVisual
     End Function
 
-    Private Shared Function Crawl(site As String, seconds As Integer) As MainPage
-        Dim page As MainPage = Open()
+    Private Shared Function Crawl(site As String, seconds As Integer, Optional page As MainPage = Nothing) As MainPage
+        If page Is Nothing Then page = Open()
         page.url.Text = site
         page.go.OnClick()
         Deployment.Current.Dispatcher.Run(TimeSpan.FromSeconds(seconds))
@@ -44,7 +44,7 @@ Public Class Jobs
     Public Sub FailedRequestIsReportedToThePage()
         Dim errors As New IO.StringWriter()
         Console.SetError(errors)
-        Crawl("localhost:8009", 3)
+        Assert.NotEmpty(Crawl("localhost:8001", 4, Crawl("localhost:8009", 3)).diagram.Links)
         Assert.Contains("throw new Error(""Unhandled Error in Silverlight Application ", errors.ToString())
     End Sub
 End Class
