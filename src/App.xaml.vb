@@ -40,7 +40,7 @@ Partial Public Class App
             Dim errorMsg As String = e.ExceptionObject.Message + e.ExceptionObject.StackTrace
             ' Double quotes and CRLF pairs are replaced so the text can sit inside the JavaScript
             ' string literal passed to Eval.
-            errorMsg = errorMsg.Replace(""""c, "'"c).Replace(ChrW(13) & ChrW(10), "\n")
+            errorMsg = errorMsg.Replace(""""c, "'"c).Replace(vbCrLf, "\n")
 
             System.Windows.Browser.HtmlPage.Window.Eval("throw new Error(""Unhandled Error in Silverlight Application " + errorMsg + """);")
 

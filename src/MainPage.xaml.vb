@@ -119,8 +119,7 @@ Public Partial Class MainPage
 
     Public Sub Parse(ByVal links As String)
 
-        Dim now As DateTime = DateTime.Now
-        For Each link As String In links.Split(New Char() {Chr(10)})
+        For Each link As String In links.Split(ControlChars.Lf)
 
             If link.Length = 0 Then
                 Continue For 'skip empty lines
@@ -162,7 +161,6 @@ Public Partial Class MainPage
         'end execusion for this referer
         referer.ClearValue(DiagramItem.BrushProperty)
         referer = Nothing
-        Dim elapsed As TimeSpan = DateTime.Now - now
 
     End Sub
 
