@@ -65,12 +65,12 @@ Public Partial Class MainPage
 
             Me.Index()
         Else
-            url.Dispatcher.BeginInvoke(New Action(AddressOf Me.TimerT))
+            url.Dispatcher.BeginInvoke(New Action(AddressOf Me.TimerCheckOnUIThread))
         End If
 
     End Sub
 
-    Private Sub TimerT()
+    Private Sub TimerCheckOnUIThread()
 
         Me.TimerCheck(Nothing)
 
