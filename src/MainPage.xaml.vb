@@ -97,7 +97,7 @@ Public Partial Class MainPage
         referer = Me.EnsureSite(site)
         referer.Brush = Brushes.Red
 
-        ' htt request
+        ' http request
         wc = New WebClient()
         Dim enc As String = HttpUtility.UrlEncode(url)
         ' The address is resolved against the page hosting the plug-in.
@@ -158,7 +158,7 @@ Public Partial Class MainPage
         diagram.ResizeToFitItems(10)
 
 
-        'end execusion for this referer
+        'end execution for this referer
         referer.ClearValue(DiagramItem.BrushProperty)
         referer = Nothing
 
