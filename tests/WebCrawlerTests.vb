@@ -1,5 +1,5 @@
-' One test a job, with the web site and sites 1 to 3 (1 links to 2 and 3, 2 to 3 and 1) that tests/run serves.
-Public Class Jobs
+' The web site and sites 1 to 3 (1 links to 2 and 3, 2 to 3 and 1) are served by tests/run.
+Public Class WebCrawlerTests
     Private Shared Function Open() As MainPage
         HtmlPage.Document.DocumentUri = New Uri("http://127.0.0.1:8080/")
         Dim app As New App()
